@@ -843,8 +843,9 @@ Err_fConvertFile2Xls:
 	End Function
 
 	''' <summary>
-	''' Maps 1 to 256 onto A to IV from a table rebuilt on each call: 1 gives A, 27 gives AA, 46
-	''' gives AT. Any number outside that range, including 0, gives an empty string.
+	''' Maps 1 to 702 onto A to ZZ: 1 to 256 from a table rebuilt on each call, higher numbers from
+	''' two of its letters. 1 gives A, 27 gives AA, 46 gives AT, 257 gives IW. Any number outside
+	''' that range, including 0, gives an empty string.
 	''' </summary>
 	Public Function fExcelColumnName(ByVal pColNumber As Long) As String
 		' Give an Excel Column number, will return the column name
@@ -1109,6 +1110,8 @@ Err_fConvertFile2Xls:
 		xlCol(256) = "IV"
 		If pColNumber >= 1 And pColNumber <= 256 Then
 			ColumnLetters = xlCol(pColNumber)
+		ElseIf pColNumber > 256 And pColNumber <= 702 Then
+			ColumnLetters = xlCol((pColNumber - 1) \ 26) & xlCol((pColNumber - 1) Mod 26 + 1)
 		End If
 		fExcelColumnName = ColumnLetters
 	End Function
