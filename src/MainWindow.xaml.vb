@@ -460,6 +460,7 @@ Public Class MainWindow
 Exit_fConvertFile:
 		Exit Function
 Err_fConvertFile:
+		FileClose(fnum, Rec)
 		MsgBox(Err.Description, MsgBoxStyle.Critical, vAppTitle)
 		GoTo Exit_fConvertFile
 	End Function
