@@ -837,8 +837,10 @@ Err_fConvertFile:
 		Msgbox("The converted file is:" & CRLF & CRLF & txtExpFileName.Text, MsgBoxStyle.Information, vAppTitle)
 		Process.Start(txtExpFileName.Text)
 Exit_fConvertFile2Xls:
+		If Not excelEngine Is Nothing Then excelEngine.Dispose()
 		Exit Function
 Err_fConvertFile2Xls:
+		FileClose(fnum)
 		MsgBox(Err.Description, MsgBoxStyle.Critical, vAppTitle)
 		GoTo Exit_fConvertFile2Xls
 	End Function

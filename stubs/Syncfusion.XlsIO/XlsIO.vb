@@ -4,7 +4,16 @@ Imports System.IO
 Imports ClosedXML.Excel
 
 Public Class ExcelEngine
+	Implements IDisposable
+
 	Public ReadOnly Property Excel As New ExcelApplication
+
+	''' <summary>
+	''' Releases every workbook that Excel.Workbooks.Add made.
+	''' </summary>
+	Public Sub Dispose() Implements IDisposable.Dispose
+		Excel.Workbooks.Close()
+	End Sub
 End Class
 
 Public Class ExcelApplication
@@ -12,12 +21,23 @@ Public Class ExcelApplication
 End Class
 
 Public Class ExcelWorkbooks
+	Private ReadOnly Added As New List(Of ExcelWorkbook)
+
 	''' <summary>
 	''' A new workbook with one empty worksheet.
 	''' </summary>
 	Public Function Add() As IWorkbook
-		Return New ExcelWorkbook
+		Dim Workbook As New ExcelWorkbook
+		Added.Add(Workbook)
+		Return Workbook
 	End Function
+
+	Friend Sub Close()
+		For Each Workbook As ExcelWorkbook In Added
+			Workbook.Close()
+		Next
+		Added.Clear()
+	End Sub
 End Class
 
 Public Interface IWorkbook
@@ -54,6 +74,10 @@ Friend Class ExcelWorkbook
 		Using Stream As FileStream = File.Create(path)
 			Book.SaveAs(Stream)
 		End Using
+	End Sub
+
+	Friend Sub Close()
+		Book.Dispose()
 	End Sub
 End Class
 
