@@ -191,7 +191,7 @@ Public Class MainWindow
 		' maximum-1 receive splits.
 		Dim SplitCat(Val(txtMaxSplitsNum.Text)) As String, SplitAmount(Val(txtMaxSplitsNum.Text)) As String
 		Dim SplitMemo(Val(txtMaxSplitsNum.Text)) As String, SplitPercent(Val(txtMaxSplitsNum.Text)) As String
-		Dim areTherePercentSplits As Boolean
+		Dim areThereSplits As Boolean
 		On Error GoTo Err_fConvertFile
 
 		' Used only for line breaks inside message boxes. Output lines end through PrintLine.
@@ -220,7 +220,7 @@ Public Class MainWindow
 		' fRec served as the header counter above. From here it counts filled split slots in the
 		' current record, so it must start at 0.
 		fRec = 0
-		areTherePercentSplits = False
+		areThereSplits = False
 
 		' Field values build up across lines and are only written at a "^" line. Lines after the
 		' last "^" are read but produce no row.
@@ -309,24 +309,23 @@ Public Class MainWindow
 					If fRec < Val(Me.txtMaxSplitsNum.Text) Then
 						SplitCat(fRec) = Mid(sBuf, 2)
 					End If
-					' Set by any split line, not only by "%".
-					areTherePercentSplits = True
+					areThereSplits = True
 				Case "E"
 					If fRec < Val(Me.txtMaxSplitsNum.Text) Then
 						SplitMemo(fRec) = Mid(sBuf, 2)
 					End If
-					areTherePercentSplits = True
+					areThereSplits = True
 				Case "%"
 					If fRec < Val(Me.txtMaxSplitsNum.Text) Then
 						SplitPercent(fRec) = Mid(sBuf, 2)
 					End If
-					areTherePercentSplits = True
+					areThereSplits = True
 				Case "$"
 					If fRec < Val(Me.txtMaxSplitsNum.Text) Then
 						SplitAmount(fRec) = Mid(sBuf, 2)
 						fRec = fRec + 1
 					End If
-					areTherePercentSplits = True
+					areThereSplits = True
 				Case "N"
 					checkNum = Mid(sBuf, 2)
 				Case "A"
@@ -390,7 +389,7 @@ Public Class MainWindow
 					' the maximum, which would suppress the padding below when this record has no
 					' splits.
 					cntr = 0
-					If areTherePercentSplits Then
+					If areThereSplits Then
 						' On exit cntr equals fRec, the number of filled groups, and the padding
 						' continues from there.
 						For cntr = 0 To fRec - 1
@@ -398,7 +397,7 @@ Public Class MainWindow
 						Next
 						'Re-initializes for new record
 						fRec = 0
-						areTherePercentSplits = False
+						areThereSplits = False
 					End If
 					' Pads with empty groups so every row has the same column count as the header.
 					' A maximum of 10 with 3 splits gives 3 filled and 7 empty groups.
@@ -483,7 +482,7 @@ Err_fConvertFile:
 		Dim lineItemPricePerUnit As String, lineItemTaxableFlag As String
 		Dim SplitCat(Val(txtMaxSplitsNum.Text)) As String, SplitAmount(Val(txtMaxSplitsNum.Text)) As String
 		Dim SplitMemo(Val(txtMaxSplitsNum.Text)) As String, SplitPercent(Val(txtMaxSplitsNum.Text)) As String
-		Dim areTherePercentSplits As Boolean, CRLF As String
+		Dim areThereSplits As Boolean, CRLF As String
 		On Error GoTo Err_fConvertFile2Xls
 
 		CRLF = vbCr
@@ -574,7 +573,7 @@ Err_fConvertFile:
 
 		fXlsRow = 2
 		fRec = 0
-		areTherePercentSplits = False
+		areThereSplits = False
 
 		Do While Not EOF(fnum) 'Loop until end of file.
 			sBuf = LineInput(fnum) 'read in a line of input
@@ -642,23 +641,23 @@ Err_fConvertFile:
 					If fRec < Val(Me.txtMaxSplitsNum.Text) Then
 						SplitCat(fRec) = Mid(sBuf, 2)
 					End If
-					areTherePercentSplits = True
+					areThereSplits = True
 				Case "E"
 					If fRec < Val(Me.txtMaxSplitsNum.Text) Then
 						SplitMemo(fRec) = Mid(sBuf, 2)
 					End If
-					areTherePercentSplits = True
+					areThereSplits = True
 				Case "%"
 					If fRec < Val(Me.txtMaxSplitsNum.Text) Then
 						SplitPercent(fRec) = Mid(sBuf, 2)
 					End If
-					areTherePercentSplits = True
+					areThereSplits = True
 				Case "$"
 					If fRec < Val(Me.txtMaxSplitsNum.Text) Then
 						SplitAmount(fRec) = Mid(sBuf, 2)
 						fRec = fRec + 1
 					End If
-					areTherePercentSplits = True
+					areThereSplits = True
 				Case "N"
 					checkNum = Mid(sBuf, 2)
 				Case "A"
@@ -722,7 +721,7 @@ Err_fConvertFile:
 					fXlsCol = fXlsCol + 1
 					worksheet.Range(fExcelColumnName(fXlsCol) & fXlsRow).Text = clearedStatus
 					fXlsCol = fXlsCol + 1
-					If areTherePercentSplits Then
+					If areThereSplits Then
 						' Same stepping as the header loop, so group cntr starts at column
 						' 4*cntr+6. The bound is inclusive, so slot fRec is also written; it holds
 						' only S, E or % text not yet closed by "$". The extra array element keeps
@@ -738,7 +737,7 @@ Err_fConvertFile:
 						Next
 						'Re-initializes for new record
 						fRec = 0
-						areTherePercentSplits = False
+						areThereSplits = False
 					End If
 
 					' Fixed columns start at the same place as in the header, whatever number of
